@@ -39,12 +39,6 @@ Partial Public Class ClassClusterizerXL
 #Region "ЛОКАЛИЗАЦИЯ ДИАЛОГА"
 
     ''' <summary>
-    ''' Shared across the add-in. While it is Nothing, SaveFormParameters stores the language list's
-    ''' selection instead.
-    ''' </summary>
-    Public Shared GlobalLanguage As CultureInfo
-
-    ''' <summary>
     ''' Текст заголовка
     ''' </summary>
     Public Shared ReadOnly Property CaptionTextError() As String
@@ -52,66 +46,6 @@ Partial Public Class ClassClusterizerXL
             ' These properties read LocalizedText on every access, so the text follows the current
             ' language without being cached.
             Return LocalizedText.GetMessage(0)
-        End Get
-
-    End Property
-
-    ''' <summary>
-    ''' Диапазон ячеек не задан
-    ''' </summary>
-    Public Shared ReadOnly Property TextEmptyAddres() As String
-        Get
-            Return LocalizedText.GetMessage(24)
-        End Get
-
-    End Property
-
-    ''' <summary>
-    ''' Неправильно заданный диапазон (отсальные ошибки)
-    ''' </summary>
-    Public Shared ReadOnly Property TextErrorAddres() As String
-        Get
-            Return LocalizedText.GetMessage(23)
-        End Get
-
-    End Property
-
-    ''' <summary>
-    ''' Значение входных сигналов не числовые
-    ''' </summary>
-    Public Shared ReadOnly Property TextErrorDataValue() As String
-        Get
-            Return LocalizedText.GetMessage(44)
-        End Get
-
-    End Property
-
-    ''' <summary>
-    ''' Указание адреса недопустимых ячеек 
-    ''' </summary>
-    Public Shared ReadOnly Property ErrorNotNumerickAddress() As String
-        Get
-            Return LocalizedText.GetMessage(43)
-        End Get
-
-    End Property
-
-    ''' <summary>
-    ''' Диапазоны не артибутов и не входных сигналов не должны пересекаться
-    ''' </summary>
-    Public Shared ReadOnly Property TextIntersectRange() As String
-        Get
-            Return LocalizedText.GetMessage(41)
-        End Get
-
-    End Property
-
-    ''' <summary>
-    ''' Количество кластеров должно быть меньше количества входных кластеров
-    ''' </summary>
-    Public Shared ReadOnly Property TextErrorClustersCount() As String
-        Get
-            Return LocalizedText.GetMessage(42)
         End Get
 
     End Property
@@ -139,9 +73,6 @@ Partial Public Class ClassClusterizerXL
         mySettings1.Language = GlobalLanguage
     End Sub
 
-    Public Shared Sub LoadAllConstantLanguage()
-    End Sub
-
 #End Region
 
 #Region "   ПРОВЕРКА ЗАПОЛНЕНИЯ ПОЛЕЙ ПАРАМЕТРОВ   "
@@ -167,46 +98,6 @@ Partial Public Class ClassClusterizerXL
                 Return False
             End Try
         End If
-    End Function
-
-    ''' <summary>
-    ''' Проверка введеных значений на числовое значение
-    ''' </summary>
-    ''' <param name="refEditValue">Значение</param>
-    ''' <returns></returns>
-    Public Shared Function CheckNumericData(ByRef refEditValue As String) As Boolean
-        Dim mySheet As [Worksheet] = CType(MyExcelProperties.MyExcel.ActiveSheet, [Worksheet])
-        Dim rngCell As [Range] = MyExcelProperties.MyExcel.Range(refEditValue)
-        Dim myCellRows As Long = rngCell.Rows.Count - 1
-        Dim myCellColums As Long = rngCell.Columns.Count - 1
-
-        ' Stores the relative address of the whole range. For example, Sheet1!$B$2:$D$11 gives 9
-        ' as the last row offset and 2 as the last column offset, so the text is B2:D11.
-        ClassClusterizerXL.ClusterCellInputs =
-            rngCell.Cells(1, 1).Address(0, 0) & ":" & rngCell.Cells(myCellRows + 1, myCellColums + 1).Address(0, 0)
-        'Проверка на ввод возможных ошибок 
-        Dim rngTestCell As [Range] = mySheet.Range(ClassClusterizerXL.ClusterCellInputs)
-        Dim cellValue As Object
-        ' The loops are zero-based while Range indexing starts at 1, hence the +1 offsets.
-        For i As Integer = 0 To myCellRows
-            For k As Integer = 0 To myCellColums
-                cellValue = TryCast(rngTestCell(i + 1, k + 1), [Range]).Value
-                ' Blank cells pass. Only a filled cell that IsNumeric rejects fails the check, and
-                ' text such as "12" counts as numeric.
-                If cellValue IsNot Nothing Then
-                    If Not Microsoft.VisualBasic.IsNumeric(cellValue) Then
-                        Return False
-                    End If
-                End If
-            Next
-        Next
-        rngCell = Nothing
-        mySheet = Nothing
-
-
-        Return True
-
-
     End Function
 
 #End Region

@@ -10,7 +10,7 @@ Imports MyExcelProperties
 ''' message texts and the address checks used before a run. Instance members are the entry points
 ''' for the licence check, registration and update check.
 ''' </summary>
-Public Class ClassClusterizerXL
+Partial Public Class ClassClusterizerXL
     Public Shared ClusterNeuroClusterizer As Long
     Public Shared ClusterCellInputs As String
     Public Shared ClusterCellOutputs As String
@@ -50,6 +50,10 @@ Public Class ClassClusterizerXL
     Public Sub New(ByRef globalLanguage As CultureInfo)
         myGlobalLanguage = globalLanguage
     End Sub
+    ''' <summary>
+    ''' Shared across the add-in. While it is Nothing, SaveFormParameters stores the language list's
+    ''' selection instead.
+    ''' </summary>
     Public Shared Property GlobalLanguage() As CultureInfo
         Set(ByVal value As CultureInfo)
             myGlobalLanguage = value
@@ -165,17 +169,6 @@ Public Class ClassClusterizerXL
         TextTrialPeriod = LocalizedText.GetResourceString(37, ResourceStrings.GetString(1483905087))
     End Sub
 
-    ''' <summary>
-    ''' Inverted result: True means Excel could not resolve the address, False means it could.
-    ''' </summary>
-    Public Shared Function CheckParameterFieldClusterizer(ByRef fieldRange As String) As Boolean
-        Dim error_Renamed As Boolean = False
-        If CheckParameterFieldClusterizerRange(fieldRange) Then
-        Else
-            error_Renamed = True
-        End If
-        Return error_Renamed
-    End Function
     '************************************************************************
     'functions for check class result address
     Public Shared Function CheckNumericData(ByRef inputRange As String) As Boolean
@@ -244,16 +237,6 @@ Public Class ClassClusterizerXL
             error_Renamed = True
         End Try
         Return error_Renamed
-    End Function
-    '************************************************************************
-    Private Shared Function CheckParameterFieldClusterizerRange(ByRef fieldRange As String) As Boolean
-        Try
-            Dim R1 As Range
-            R1 = MyExcel.Range(fieldRange)
-        Catch ex As Exception
-            Return True
-        End Try
-        Return False
     End Function
     '************************************************************************
     Public Sub RunRegistration()

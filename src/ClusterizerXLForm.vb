@@ -233,7 +233,7 @@ Public Class ClusterizerXLForm
             ' rowsCount rows below it in the same column. It therefore always covers as many rows
             ' as the input, whatever height the user selected. Address(False, False) gives
             ' relative addresses without dollar signs.
-            ClusterCellOutputs = .Range(OutputRangeEditor.RefEditValue).Cells(1, 1).Address(False, False) & "Вектор выходных сигналов" &
+            ClusterCellOutputs = .Range(OutputRangeEditor.RefEditValue).Cells(1, 1).Address(False, False) & ":" &
                                  .Range(OutputRangeEditor.RefEditValue).Cells(rowsCount, 1).Address(False, False)
             ' Replaces the relative address that CheckNumericData stored here with the text as
             ' entered, which includes the sheet name.
@@ -387,6 +387,12 @@ Public Class ClusterizerXLForm
         Me.CheckBoxSaveSettings.Checked = mySettings.CheckBoxSaveSettings
         'сохранять последние введенные значения в диапазоны
         Me.CheckBoxSaveRangeValues.Checked = mySettings.CheckBoxSaveRangeValues
+        ' список языков
+        If ComboBoxLanguage.Items.Count = 0 Then
+            ComboBoxLanguage.DisplayMember = "NativeName"
+            ComboBoxLanguage.Items.AddRange(LocalizedText.Languages)
+        End If
+        ComboBoxLanguage.SelectedItem = mySettings.Language
         ' Размер формы
         Me.Size = mySettings.ClustirizerFormSize
         'Расположение формы

@@ -277,7 +277,7 @@ Public Class COutputFormatting
             Else
                 NewArray(i - 1) = _Title.Cells(i, tmpColumns).Value
             End If
-            _Title.Cells(i, tmpColumns) = Me.ResultArray(i - 1)
+            _Title.Cells(i, tmpColumns) = Me.ResultArray(i)
         Next i
 
         strTitle = _Title.Parent.Name.ToString
@@ -302,9 +302,9 @@ Public Class COutputFormatting
         With _Title
             For i = 1 To tmpRows
                 If _Title.Cells(i, tmpColumns).Value Is Nothing Then
-                    Me.ResultArray(i - 1) = Nothing
+                    Me.ResultArray(i) = Nothing
                 Else
-                    Me.ResultArray(i - 1) = _Title.Cells(i, tmpColumns).Value
+                    Me.ResultArray(i) = _Title.Cells(i, tmpColumns).Value
                 End If
                 .Cells(i, tmpColumns).Value = NewArray(i - 1)
             Next i
