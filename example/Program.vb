@@ -40,10 +40,10 @@ Public Module Program
             Case "register" : addIn.RunRegistration()
             Case "update" : addIn.RunAutoupdate()
         End Select
-        Do While Application.OpenForms.Count > 0
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
+        ' A real message loop, so that dialog keys such as Enter reach the open forms.
+        Dim messageLoop As New ApplicationContext()
+        AddHandler Application.Idle, Sub() If Application.OpenForms.Count = 0 Then messageLoop.ExitThread()
+        Application.Run(messageLoop)
 
         Dim values As Object = sheet.UsedRange.Value
         If TypeOf values Is Object(,) Then
