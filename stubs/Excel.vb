@@ -126,7 +126,6 @@ Namespace Microsoft.Office.Interop.Excel
             "^(?:'?([^'!]+)'?!)?\$?([A-Z]{1,3})\$?(\d{1,7})(?::\$?([A-Z]{1,3})\$?(\d{1,7}))?$", RegexOptions.IgnoreCase)
         Private ReadOnly Book As Workbook
         Private ReadOnly Data As New Dictionary(Of Long, Cell)
-        Friend ReadOnly BorderStyles As New Dictionary(Of String, Border)
 
         Friend Sub New(book As Workbook, name As String)
             Me.Book = book
@@ -406,13 +405,11 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ''' <summary>
-        ''' One edge's border settings for this range: kept, drawing nothing.
+        ''' One edge's border settings for this range: accepted, drawing nothing.
         ''' </summary>
         Public ReadOnly Property Borders(Index As XlBordersIndex) As Border
             Get
-                Dim key = Address() & "|" & CInt(Index)
-                If Not Sheet.BorderStyles.ContainsKey(key) Then Sheet.BorderStyles(key) = New Border()
-                Return Sheet.BorderStyles(key)
+                Return New Border()
             End Get
         End Property
 
