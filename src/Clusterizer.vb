@@ -87,8 +87,8 @@ Public Class Clusterizer
 
     ''' <summary>
     ''' mRng is expected to hold numbers, rows in the first dimension and columns in the second.
-    ''' Only exceptions raised directly here reach the message box and give False; CreateNN, Learn,
-    ''' TrainEpoch and Test catch their own.
+    ''' Exceptions raised here, in CreateNN or in PrintResults reach the message box and give False;
+    ''' Learn, TrainEpoch and Test catch their own.
     ''' </summary>
     Public Function StartClusterizer(ByRef mRng As Object(,)) As Boolean
         Dim result As Boolean = False
@@ -180,7 +180,7 @@ Public Class Clusterizer
     '//Создаем нейросеть
     Private Sub CreateNN()
         ' Inputs equal the column count and the single layer size equals the cluster count. An
-        ' exception here is not reported and leaves myNN unset.
+        ' exception here is passed on to StartClusterizer.
         Try
             Dim hiddenLayers(0) As Integer '//SOFM сеть не имеет скрытых слоёв
 
@@ -193,7 +193,7 @@ Public Class Clusterizer
             myNN = New NeuralNet(NETWORK_TYPE, 1, GetCountColumns(), hiddenLayers, m_TrainX_InitialWeights, m_ActivationFunction)
             InitializesSynapses()
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -212,6 +212,7 @@ Public Class Clusterizer
                 myNN.NormalizeSynapses()
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -372,7 +373,9 @@ Public Class Clusterizer
         MyExcel.Range(COutputFormatting1.AddressFieldClusters).Select()
         Exit Sub
 L0:
-        Err.Clear()
+        ' A failed output turns screen updating back on and is passed on to StartClusterizer.
+        MyExcel.ScreenUpdating = True
+        Throw Err.GetException()
     End Sub
 
 End Class

@@ -225,8 +225,9 @@ Public Class COutputFormatting
     Private Sub FinishingTouches()
         On Error Resume Next
         Dim Iteration As Integer
-        ' TmpRange is the header cell above the output column, set by PrintToOneColumn. Charts go
-        ' to its right, starting level with its top.
+        ' TmpRange is the header cell above the output column, or the header row above the cluster
+        ' columns, set by PrintToOneColumn or PrintToClusterColumns. Charts go to its right,
+        ' starting level with its top.
         With Me.TmpRange
             Me.XMaxChartObject = CDbl(.Left + .Width)
             Me.YMaxChartObject = CDbl(.Top)
@@ -257,7 +258,8 @@ Public Class COutputFormatting
     ''' <summary>
     ''' Sorts the sheet rows by cluster label. The labels are placed in the column just right of
     ''' ChartRange for the sort, read back in sorted order, and the column's own values are put
-    ''' back. Any failure is cleared and the sort is skipped without raising.
+    ''' back. Any failure is cleared and the sort is skipped without raising; the rows that got a
+    ''' label by then get their own values back.
     ''' </summary>
     Private Sub StartSorting()
         On Error GoTo PrintError1
@@ -312,6 +314,12 @@ Public Class COutputFormatting
         Exit Sub
 PrintError1:
         Err.Clear()
+        ' The first i - 1 rows hold a label: all of them when the sort itself failed, those before
+        ' the failing row when writing the labels failed.
+        Dim labelledRows As Long = i - 1
+        For i = 1 To labelledRows
+            _Title.Cells(i, tmpColumns).Value = NewArray(i - 1)
+        Next i
     End Sub
 
     Private Sub StartColorFill()
@@ -385,8 +393,11 @@ PrintError:
             OutputRange.Cells(0, ClusterIndex) = ResourceStrings.au(1483906355) & ClusterIndex
             OutputRange.Cells(0, ClusterIndex).Font.Bold = True
         Next ClusterIndex
+        ' FinishingTouches positions the charts from this header row.
+        Me.TmpRange = OutputRange.Cells(0, 1).Resize(1, Me.NumClusters)
         On Error GoTo PrintError
-        For Iteration = LBound(Me.ResultArray, 1) To UBound(Me.ResultArray, 1)
+        ' The entry at LBound is skipped, as in PrintToOneColumn, so the headers stay.
+        For Iteration = LBound(Me.ResultArray, 1) + 1 To UBound(Me.ResultArray, 1)
             For ClusterIndex = 1 To Me.NumClusters
                 OutputRange.Cells(Iteration, ClusterIndex) = IIf(Me.ResultArray(Iteration) = ClusterIndex, 1, 0)
             Next ClusterIndex
@@ -707,9 +718,9 @@ PrintError:
         On Error Resume Next
         Dim Obj As Object
         For Each Obj In Me.ExcelApp.ActiveWorkbook.ActiveSheet.ChartObjects
-            ' `And` does not short-circuit, so ChartTitle.Text is read even for charts without a
-            ' title. Resume Next absorbs that error.
-            If Obj.Chart.HasTitle And (Obj.Chart.ChartTitle.Text = "Avg" Or Obj.Chart.ChartTitle.Text = "avg") Then
+            ' `AndAlso` reads ChartTitle.Text only for charts with a title, so under Resume Next an
+            ' untitled chart is never taken for one of these and deleted.
+            If Obj.Chart.HasTitle AndAlso (Obj.Chart.ChartTitle.Text = "Avg" Or Obj.Chart.ChartTitle.Text = "avg") Then
                 Obj.Delete()
             End If
         Next Obj
@@ -1144,7 +1155,7 @@ ChartError:
                 myCheck2 = appExcel.ConvertFormula(Extra1, Excel.XlReferenceStyle.xlR1C1, Excel.XlReferenceStyle.xlA1, Missing.Value, R1C1_out1)
             End If
             If IsError(myCheck2) Then  ' Check for Errors and return original address is neccessary
-                Extra2 = Address
+                Extra2 = Extra1
             ElseIf Right(myCheck2, 1) = "]" Then
                 Extra2 = Mid(myCheck2, 2, Len(myCheck2) - 2)
             Else

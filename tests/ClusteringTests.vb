@@ -32,6 +32,26 @@ Public Class ClusteringTests
     End Sub
 
     <Fact>
+    Public Sub ClusterColumnsKeepTheirHeaders()
+        Dim formatting As New COutputFormatting() With {.myExcel = MyExcelProperties.MyExcel}
+        With formatting
+            .Clusters = 3
+            ' As Clusterizer.Outputs gives them: entry 0 unused, then one label per input row.
+            .Myresult = New Long() {0, 1, 2, 3, 1, 2, 3, 1, 2, 3, 1, 2, 3}
+            .OutputCells = "D2:D13"
+            .ToOneColumn = False
+            .TotalRange = "Sheet1!A2:C13"
+            .InputRange = "Sheet1!A2:C13"
+            .DrawCharts = False
+            .PrintData()
+        End With
+        For cluster As Integer = 1 To 3
+            Assert.EndsWith(CStr(cluster), CStr(sheet.Cells(1, 3 + cluster).Value))
+            Assert.Equal(If(cluster = 1, 1, 0), CInt(sheet.Cells(2, 3 + cluster).Value))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ScaleValueMapsOnlyValuesInsideTheSourceRange()
         Dim clusterizer As New Clusterizer()
         Assert.Equal(0.5, clusterizer.ScaleValue(15, 10, 20, 0.001, 0.999), 9)

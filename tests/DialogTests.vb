@@ -18,10 +18,13 @@ Public Class DialogTests
 
     <Fact>
     Public Sub ClusterizeWritesClustersStatisticsColoursAndFilter()
+        ' A chart of the user's own, without a title, is left where it is.
+        MyExcelProperties.MyExcel.Charts.Add().Location(Excel.XlChartLocation.xlLocationAsObject, "Sheet1")
         Dim form As ClusterizerXLForm = OpenDialog("Sheet1!A2:C13", "Sheet1!D2")
         Assert.Empty(Answering(Sub() form.ButtonClusterize.PerformClick()))
 
         Assert.True(form.IsDisposed)
+        Assert.Equal(1, sheet.Shapes.Count)
         ' Each group of rows has one cluster number of its own, written beside the row's data.
         Dim clusterOfGroup As New Dictionary(Of Integer, Integer)
         For row As Integer = 2 To 13
