@@ -1,12 +1,8 @@
 #Region "Imports Clusters"
 
 Imports Microsoft.Office.Interop.Excel
-Imports NN_Lib_NET6.ClusterMap
-Imports NN_Lib_NET6.ClusterizatedNeuralNetwork
-Imports NN_Lib_NET6.WinSomNetwork
 Imports System.Globalization
 Imports System.Windows.Forms
-Imports WinSomNetwork.NN_Lib_NET6.ClustersBuilder
 
 #End Region ' Imports
 

@@ -1,7 +1,4 @@
 Imports MyRefEditControl
-Imports NN_Lib_NET6.ClusterMap
-Imports NN_Lib_NET6.ClusterizatedNeuralNetwork
-Imports NN_Lib_NET6.WinSomNetwork
 Imports ClusterizerXLLibrary.ClassClusterizerXL
 Imports MlRuntime
 
