@@ -51,11 +51,8 @@ Partial Public Class ClassClusterizerXL
     ''' </summary>
     Public Shared ReadOnly Property TextMsgRestoreSettingDefault() As String
         Get
-            Dim sMessage22 As String = LocalizedText.GetMessage(22)
-            Const CrLf As String = vbCr & vbLf
             ' The result is message 34, a CR LF line break, then message 22.
-            sMessage22 = LocalizedText.GetMessage(34) & CrLf & sMessage22
-            Return sMessage22
+            Return LocalizedText.GetMessage(34) & vbCrLf & LocalizedText.GetMessage(22)
         End Get
 
     End Property
@@ -64,9 +61,8 @@ Partial Public Class ClassClusterizerXL
     ''' Сохранение языка 
     ''' </summary>
     Public Shared Sub SaveLanguage()
-        Dim mySettings1 As My.MySettings = My.MySettings.Default
         ' Only the in-memory value changes; nothing here calls Save.
-        mySettings1.Language = GlobalLanguage
+        My.MySettings.Default.Language = GlobalLanguage
     End Sub
 
 #End Region
@@ -79,7 +75,6 @@ Partial Public Class ClassClusterizerXL
     ''' <param name="refEditValue">Значение введенное в контроль</param>
     ''' <returns></returns>
     Public Shared Function CheckParameterFieldClusterizer(ByRef refEditValue As String) As Boolean
-        Dim sTextError As String = ""
         ' An empty address returns False without calling Excel.
         If String.IsNullOrEmpty(refEditValue) Then
             Return False
@@ -90,7 +85,6 @@ Partial Public Class ClassClusterizerXL
                 Dim rngCells As [Range] = MyExcelProperties.MyExcel.Range(refEditValue)
                 Return rngCells IsNot Nothing
             Catch ex As Exception
-                sTextError = ex.Message
                 Return False
             End Try
         End If

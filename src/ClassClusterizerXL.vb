@@ -133,8 +133,7 @@ Partial Public Class ClassClusterizerXL
             End With
             clsUpdate = Nothing
             ' The automatic-check flag is saved only after RunAutoupdate returns normally.
-            Dim SettingsProperty As My.MySettings = My.Settings
-            With SettingsProperty
+            With My.Settings
                 .CheckBoxAutomatically = automatic
                 .Save()
             End With
@@ -174,7 +173,7 @@ Partial Public Class ClassClusterizerXL
     Public Shared Function CheckNumericData(ByRef inputRange As String) As Boolean
         Dim result As Boolean = False
         Try
-            Dim S, R As Integer
+            Dim row, column As Integer
             'Counter size arrays
             Dim RowCount As Integer
             Dim ColCount As Integer
@@ -186,23 +185,23 @@ Partial Public Class ClassClusterizerXL
             clsrng = MyExcel.Range(inputRange)
             ValReadArray = clsrng.Value
             If Not ValReadArray Is Nothing Then
-                ' A multi-cell range returns a 1-based two-dimensional array, so S and R are also
-                ' valid offsets for clsrng.Cells; a single cell returns a scalar and is handled in
-                ' the Else branch.
+                ' A multi-cell range returns a 1-based two-dimensional array, so row and column are
+                ' also valid offsets for clsrng.Cells; a single cell returns a scalar and is handled
+                ' in the Else branch.
                 If IsArray(ValReadArray) = True Then
                     'получаем мерность массива:
                     RowCount = UBound(ValReadArray, 1)
                     ColCount = UBound(ValReadArray, 2)
-                    For S = LBound(ValReadArray, 1) To RowCount Step 1
-                        For R = LBound(ValReadArray, 2) To ColCount Step 1
-                            If IsNumeric(ValReadArray(S, R)) = False Then
+                    For row = LBound(ValReadArray, 1) To RowCount Step 1
+                        For column = LBound(ValReadArray, 2) To ColCount Step 1
+                            If IsNumeric(ValReadArray(row, column)) = False Then
                                 ' Cells is relative to clsrng, but Address gives the sheet address
                                 ' without dollar signs, e.g. "C5".
-                                ErrorNotNumerickAddress = clsrng.Cells(S, R).Address(False, False)
+                                ErrorNotNumerickAddress = clsrng.Cells(row, column).Address(False, False)
                                 Return result
                             End If
-                        Next R
-                    Next S
+                        Next column
+                    Next row
                     result = True
                 Else
                     If IsNumeric(ValReadArray) = False Then
@@ -220,7 +219,7 @@ Partial Public Class ClassClusterizerXL
     End Function
     '************************************************************************
     Public Shared Function CheckParameterFieldIntersect(ByRef fieldRangeInput As String, ByRef fieldRangeOutput As String) As Boolean
-        Dim error_Renamed As Boolean
+        Dim noIntersection As Boolean
         Try
             Dim R1, R2 As Range
             Dim rng As Range
@@ -229,14 +228,14 @@ Partial Public Class ClassClusterizerXL
             rng = MyExcel.Intersect(R1, R2)
 
             If rng Is Nothing Then
-                error_Renamed = True
+                noIntersection = True
             Else
-                error_Renamed = False
+                noIntersection = False
             End If
         Catch ex As Exception
-            error_Renamed = True
+            noIntersection = True
         End Try
-        Return error_Renamed
+        Return noIntersection
     End Function
     '************************************************************************
     Public Sub RunRegistration()
