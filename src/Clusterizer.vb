@@ -38,16 +38,16 @@ Public Class Clusterizer
     Private m_OutputsArray() As Long '// выходные данные (номера кластеров для каждой строки)
     '//Отдельно объявлены переменные обучения
     '// =====
-    Private m_TrainX_InitialWeights As Double
-    Private m_TrainX_StartLearningRadius As Long
+    Private m_InitialWeights As Double
+    Private m_StartLearningRadius As Long
     Private m_StartLearningRate As Double
-    Private m_TrainY_Epochs As Long
+    Private m_Epochs As Long
 
     Private m_bConvexAdapt As Boolean
     Private m_bScaleVectors As Boolean
     Private m_bCancel As Boolean
     Private m_ActivationFunction As enuActivationFunction
-    Private _BooleanDrawCharts As Boolean
+    Private m_bDrawCharts As Boolean
     Private m_CountClusters As Long
     ' стратификация
     Public Property Clusters() As Long
@@ -73,15 +73,15 @@ Public Class Clusterizer
     ''' epochs give 0.495 at epoch 1 and 0 at epoch 100, so the last epoch trains at rate 0.
     ''' </summary>
     Private Function ComputeLearningRate(ByVal posLearn As Long) As Double
-        Return m_StartLearningRate * (1.0 - CDbl(posLearn) / CDbl(m_TrainY_Epochs))
+        Return m_StartLearningRate * (1.0 - CDbl(posLearn) / CDbl(m_Epochs))
     End Function
     ''' <summary>
     ''' The Double quotient is converted to Long by rounding to nearest, ties to even. Example:
     ''' start radius 3 and 10 epochs give 3*9/12 = 2.25 -&gt; 2 at epoch 1, 1.25 -&gt; 1 at epoch 5
     ''' and 0 at epoch 10. Because of the 1.2 factor the radius never reaches its start value.
     ''' </summary>
-    Private Function ComputeLearningRadius(ByVal _posLearn As Long) As Long
-        Return m_TrainX_StartLearningRadius * (m_TrainY_Epochs - _posLearn) / (m_TrainY_Epochs * 1.2)
+    Private Function ComputeLearningRadius(ByVal posLearn As Long) As Long
+        Return m_StartLearningRadius * (m_Epochs - posLearn) / (m_Epochs * 1.2)
     End Function
 
 
@@ -96,7 +96,7 @@ Public Class Clusterizer
             Dim SettingsProperty As My.MySettings = My.Settings
             '//Присваиваем входные параметры
             m_Data = mRng
-            m_TrainX_InitialWeights = SettingsProperty.NumericUpDownInitialWeights
+            m_InitialWeights = SettingsProperty.NumericUpDownInitialWeights
             Select Case SettingsProperty.ArrayClusterizerFunction
                 Case 0
                     m_ActivationFunction = enuActivationFunction.ACTIVATE_FUNC_ZEROT
@@ -109,13 +109,13 @@ Public Class Clusterizer
                 Case Else
                     m_ActivationFunction = enuActivationFunction.ACTIVATE_FUNC_EXP05
             End Select
-            m_TrainY_Epochs = SettingsProperty.NumericUpDownEpochs
+            m_Epochs = SettingsProperty.NumericUpDownEpochs
             ' The cluster count comes from settings and overwrites any value set through Clusters
             ' beforehand.
             m_CountClusters = SettingsProperty.NumericUpDownClusters
-            m_TrainX_StartLearningRadius = SettingsProperty.NumericUpDownStartLearningRadius
+            m_StartLearningRadius = SettingsProperty.NumericUpDownStartLearningRadius
             m_StartLearningRate = SettingsProperty.NumericUpDownSrartLearningRate ' Инициируется начальная скорость обучения 
-            _BooleanDrawCharts = SettingsProperty.CheckBoxDrawCharts
+            m_bDrawCharts = SettingsProperty.CheckBoxDrawCharts
 
             SettingsProperty = Nothing
             ' Both flags are fixed here, so every run uses convex initialization and convex input
@@ -155,24 +155,23 @@ Public Class Clusterizer
         ' Both arrays get one slot more than there are columns, as the ReDim upper bound is
         ' inclusive; only 0 to count-1 are filled. With a single row, min equals max and every
         ' scaled value becomes 0.001.
-        Dim idxColumn As Long, idxRow As Long
+        Dim idxColumn As Long, columnOffset As Long
         '//Получаем минимальные и максимальные значения каждого столбца
         ReDim m_MinValuesScaleArray(0 To GetCountColumns())
         ReDim m_MaxValuesScaleArray(0 To GetCountColumns())
 
         For idxColumn = LBound(m_Data, 2) To UBound(m_Data, 2)
-            ' idxRow is the zero-based column offset, the same index GetOneRowData uses for the
-            ' scale arrays.
-            idxRow = idxColumn - LBound(m_Data, 2)
+            ' The zero-based column offset, the same index GetOneRowData uses for the scale arrays.
+            columnOffset = idxColumn - LBound(m_Data, 2)
 
-            m_MinValuesScaleArray(idxRow) = m_Data(LBound(m_Data, 1), idxColumn)
-            m_MaxValuesScaleArray(idxRow) = m_Data(LBound(m_Data, 1), idxColumn)
+            m_MinValuesScaleArray(columnOffset) = m_Data(LBound(m_Data, 1), idxColumn)
+            m_MaxValuesScaleArray(columnOffset) = m_Data(LBound(m_Data, 1), idxColumn)
             For idxValue As Long = LBound(m_Data, 1) + 1 To UBound(m_Data, 1)
-                If m_MaxValuesScaleArray(idxRow) < m_Data(idxValue, idxColumn) Then
-                    m_MaxValuesScaleArray(idxRow) = m_Data(idxValue, idxColumn)
+                If m_MaxValuesScaleArray(columnOffset) < m_Data(idxValue, idxColumn) Then
+                    m_MaxValuesScaleArray(columnOffset) = m_Data(idxValue, idxColumn)
                 End If
-                If m_MinValuesScaleArray(idxRow) > m_Data(idxValue, idxColumn) Then
-                    m_MinValuesScaleArray(idxRow) = m_Data(idxValue, idxColumn)
+                If m_MinValuesScaleArray(columnOffset) > m_Data(idxValue, idxColumn) Then
+                    m_MinValuesScaleArray(columnOffset) = m_Data(idxValue, idxColumn)
                 End If
             Next
         Next
@@ -190,7 +189,7 @@ Public Class Clusterizer
             '// ----------------------------------------------------------------------------------------
             '// Внимание! При создании обязательно указывать имя Нейросети через константу NETWORK-TYPE
             '// ----------------------------------------------------------------------------------------
-            myNN = New NeuralNet(NETWORK_TYPE, 1, GetCountColumns(), hiddenLayers, m_TrainX_InitialWeights, m_ActivationFunction)
+            myNN = New NeuralNet(NETWORK_TYPE, 1, GetCountColumns(), hiddenLayers, m_InitialWeights, m_ActivationFunction)
             InitializesSynapses()
         Catch ex As Exception
             Throw
@@ -206,7 +205,7 @@ Public Class Clusterizer
                 '//инициализируем последний слой синапсов заданным числом
                 For idxSyn_ColumnOutput As Long = 0 To myNN.GetNumberOfOutputs() - 1
                     For idxSyn_RowInput As Long = 0 To myNN.GetNumberOfInputs() - 1
-                        myNN.SetSynapse(m_TrainX_InitialWeights, 0, idxSyn_ColumnOutput, idxSyn_RowInput)
+                        myNN.SetSynapse(m_InitialWeights, 0, idxSyn_ColumnOutput, idxSyn_RowInput)
                     Next
                 Next
                 myNN.NormalizeSynapses()
@@ -223,7 +222,7 @@ Public Class Clusterizer
             m_bCancel = False
 
             ' Инициируется основной цикл обучения 
-            For idx_Epochs As Long = 1 To m_TrainY_Epochs
+            For idx_Epochs As Long = 1 To m_Epochs
                 '//Цикл обучения не может превышать значения переменной Общее число эпох.
 
                 '// Просчитывается величина скорости обучения для каждой эпохи 
@@ -251,7 +250,7 @@ Public Class Clusterizer
             For CntSamples As Long = LBound(m_Data, 1) To UBound(m_Data, 1)
 
                 '//Получаем общий прогресс обучения
-                globalProgress = (idx_Epochs * GetSamplesCount() + GetRowNumber(CntSamples)) / (m_TrainY_Epochs / 3 * GetSamplesCount())
+                globalProgress = (idx_Epochs * GetSamplesCount() + GetRowNumber(CntSamples)) / (m_Epochs / 3 * GetSamplesCount())
 
                 '//Обучение по одному сэмплу
                 TrainSample(GetOneRowData(CntSamples, GetCountColumns()), globalProgress)
@@ -344,9 +343,9 @@ Public Class Clusterizer
         ' Screen updating is turned off while the formatter writes; a failure to change it is
         ' ignored.
         MyExcel.ScreenUpdating = False
-        On Error GoTo L0
-        Dim COutputFormatting1 As New COutputFormatting()
-        With COutputFormatting1
+        On Error GoTo PrintError
+        Dim outputFormatting As New COutputFormatting()
+        With outputFormatting
             .myExcel = MyExcel
             .Clusters = Me.Clusters
             .Myresult = Outputs
@@ -363,16 +362,16 @@ Public Class Clusterizer
             .SetColors = True
             .SetAutofilter = True
             .SortData = True
-            .DrawCharts = _BooleanDrawCharts
+            .DrawCharts = m_bDrawCharts
             .PrintData()
         End With
         On Error Resume Next
         MyExcel.ScreenUpdating = True
         ' The field address reported by the formatter is selected under Resume Next, so a failure
         ' there is ignored.
-        MyExcel.Range(COutputFormatting1.AddressFieldClusters).Select()
+        MyExcel.Range(outputFormatting.AddressFieldClusters).Select()
         Exit Sub
-L0:
+PrintError:
         ' A failed output turns screen updating back on and is passed on to StartClusterizer.
         MyExcel.ScreenUpdating = True
         Throw Err.GetException()
