@@ -177,9 +177,9 @@ Public Class ClusterizerXLForm
     Private Sub CheckAllRefEdit()
 
         ' Проверка на ввод возможных ошибок наличия адресов
-        If CheckAddressEmty(InputRangeEditor) = False Then Return
+        If CheckAddressEmpty(InputRangeEditor) = False Then Return
         ' Both emptiness checks run before any address text is handed to Excel.
-        If CheckAddressEmty(OutputRangeEditor) = False Then Return
+        If CheckAddressEmpty(OutputRangeEditor) = False Then Return
 
         ' Проверка на ввод возможных ошибок правильности адресов
         If CheckAddressAreaCorrect(InputRangeEditor) = False Then Return
@@ -191,8 +191,8 @@ Public Class ClusterizerXLForm
         If Not CheckParameterIntersect(InputRangeEditor, OutputRangeEditor) Then Return
 
         ' Проверка количествва кластеров
-        If CheckParameterClustersEpochsRadius(InputRangeEditor,
-                                              NumericUpDownClusters.Value) = False Then Return
+        If CheckParameterClustersCount(InputRangeEditor,
+                                       NumericUpDownClusters.Value) = False Then Return
 
         ' Проверка входных значений на числовые данные
         If Not CheckNumericData(InputRangeEditor.RefEditValue) Then
@@ -218,12 +218,12 @@ Public Class ClusterizerXLForm
         ' The cluster check already required at least as many rows as clusters, and the cluster
         ' control's minimum is 2. So this range has two or more rows, and Value comes back as a
         ' 1-based two-dimensional array rather than a single value.
-        Dim rngInputsCheck As System.Object(,) =
+        Dim inputValues As System.Object(,) =
                 CType(MyExcelProperties.MyExcel.Range(InputRangeEditor.RefEditValue).Value, System.Object(,))
         Dim mySom As New Clusterizer()
         ' Counted from the array bounds. For an input of B2:D11, Excel returns bounds 1 to 10, so
         ' rowsCount is 10 - 1 + 1 = 10.
-        Dim rowsCount As Long = UBound(rngInputsCheck, 1) - LBound(rngInputsCheck, 1) + 1
+        Dim rowsCount As Long = UBound(inputValues, 1) - LBound(inputValues, 1) + 1
 
         With MyExcelProperties.MyExcel
             ' The output span is rebuilt from the first cell of the output range and the cell
@@ -243,7 +243,7 @@ Public Class ClusterizerXLForm
         SaveSettings()
 
         With mySom
-            .StartClusterizer(rngInputsCheck)
+            .StartClusterizer(inputValues)
         End With
     End Sub
 
@@ -255,10 +255,10 @@ Public Class ClusterizerXLForm
     ''' Проверка количества кластеров относительно количества строк входного диапазона
     ''' </summary>
     ''' <param name="rng">Аргумент - диапазон задается в переменной типа MyRefEditControl </param>
-    ''' <param name="min">Количество кластеров</param>
+    ''' <param name="clustersCount">Количество кластеров</param>
     ''' <returns></returns>
-    Private Function CheckParameterClustersEpochsRadius(ByRef rng As MyRefEditControl.MyRefEditControl,
-                                                        ByRef min As Integer) As Boolean
+    Private Function CheckParameterClustersCount(ByRef rng As MyRefEditControl.MyRefEditControl,
+                                                 ByRef clustersCount As Integer) As Boolean
 
         Dim bCheck As Boolean = False
         Dim sRefEditValue As String = rng.RefEditValue
@@ -266,7 +266,7 @@ Public Class ClusterizerXLForm
         ' clusters passes, and 4 rows with 5 clusters fails.
         Dim myRow As Long = MyExcelProperties.MyExcel.Range(sRefEditValue).Rows.Count
 
-        If myRow < min Then
+        If myRow < clustersCount Then
             ' Each failed check switches to the first tab, where both range fields and the cluster
             ' count are.
             TabControlClusterizer.SelectedIndex = 0
@@ -281,15 +281,15 @@ Public Class ClusterizerXLForm
     ''' <summary>
     ''' Проверка диапазонов на пересечение
     ''' </summary>
-    ''' <param name="rng">Аргумент - диапазон задается в переменной типа MyRefEditControl </param>
-    ''' <param name="rng1">Аргумент - диапазон задается в переменной типа MyRefEditControl </param>
+    ''' <param name="rngInput">Аргумент - диапазон задается в переменной типа MyRefEditControl </param>
+    ''' <param name="rngOutput">Аргумент - диапазон задается в переменной типа MyRefEditControl </param>
     ''' <returns></returns>
-    Private Function CheckParameterIntersect(ByRef rng As MyRefEditControl.MyRefEditControl,
-                                             ByRef rng1 As MyRefEditControl.MyRefEditControl) As Boolean
+    Private Function CheckParameterIntersect(ByRef rngInput As MyRefEditControl.MyRefEditControl,
+                                             ByRef rngOutput As MyRefEditControl.MyRefEditControl) As Boolean
 
         Dim bCheck As Boolean = False
-        Dim sInputField As String = rng.RefEditValue
-        Dim sOutputField As String = rng1.RefEditValue
+        Dim sInputField As String = rngInput.RefEditValue
+        Dim sOutputField As String = rngOutput.RefEditValue
 
         ' A False result is reported to the user as overlapping ranges.
         If CheckParameterFieldIntersect(sInputField, sOutputField) = False Then
@@ -306,7 +306,7 @@ Public Class ClusterizerXLForm
     ''' </summary>
     ''' <param name="rng">Аргумент - диапазон задается в переменной типа MyRefEditControl </param>
     ''' <returns></returns>
-    Private Function CheckAddressEmty(ByRef rng As MyRefEditControl.MyRefEditControl) As Boolean
+    Private Function CheckAddressEmpty(ByRef rng As MyRefEditControl.MyRefEditControl) As Boolean
 
         Dim bCheck As Boolean = False
         Dim sRefEditValue As String = rng.RefEditValue
@@ -426,10 +426,8 @@ Public Class ClusterizerXLForm
             If CheckBoxSaveRangeValues.Checked Then
                 ' Only an address Excel can resolve is stored. An invalid one leaves the
                 ' previously stored address unchanged.
-                Dim IsCorrecAddress As Boolean = CheckParameterFieldClusterizer(InputRangeEditor.RefEditValue)
-                If IsCorrecAddress Then mySettings.InputRange = InputRangeEditor.RefEditValue
-                Dim IsCorrecAddres1 As Boolean = CheckParameterFieldClusterizer(OutputRangeEditor.RefEditValue)
-                If IsCorrecAddres1 Then mySettings.OutputRange = OutputRangeEditor.RefEditValue
+                If CheckParameterFieldClusterizer(InputRangeEditor.RefEditValue) Then mySettings.InputRange = InputRangeEditor.RefEditValue
+                If CheckParameterFieldClusterizer(OutputRangeEditor.RefEditValue) Then mySettings.OutputRange = OutputRangeEditor.RefEditValue
             Else
                 ' Cleared so the next session opens with empty range fields.
                 mySettings.InputRange = String.Empty
@@ -482,10 +480,10 @@ Public Class ClusterizerXLForm
     ''' </summary>
     Private Sub RestoreDefaultSettings()
 
-        Dim answerMassage As MsgBoxResult = MsgBox(LocalizedText.GetMessage(34, ResourceStrings.GetString(1483904228)), MsgBoxStyle.YesNo, ResourceStrings.GetString(1483905275))
+        Dim answer As MsgBoxResult = MsgBox(LocalizedText.GetMessage(34, ResourceStrings.GetString(1483904228)), MsgBoxStyle.YesNo, ResourceStrings.GetString(1483905275))
         ' Reset returns every setting to its default, including window size, location, ranges and
         ' language. The controls are then reloaded so they show the defaults at once.
-        If answerMassage = MsgBoxResult.Yes Then
+        If answer = MsgBoxResult.Yes Then
             ' Применение настроек формы
             My.Settings.Reset()
             LoadFormParameters()
