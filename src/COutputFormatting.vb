@@ -168,11 +168,11 @@ Public Class COutputFormatting
     Private Function InitialiseShapesByClass(ByVal Classes As Long) As Long
         ' The index is Classes Mod 15, so only entries 0 to 14 are read here. For example, class
         ' 16 gives 16 Mod 15 = 1 and class 15 gives entry 0.
-        InitialiseShapesByClass = Me.ArrayShapesByClass(Classes Mod 15 + 0)
+        InitialiseShapesByClass = Me.ArrayShapesByClass(Classes Mod 15)
     End Function
     Private Function InitialiseFillColors(ByVal Classes As Long) As Long
         ' Same wrap as InitialiseShapesByClass, e.g. class 17 reads ArrayFillColors(2).
-        InitialiseFillColors = Me.ArrayFillColors(Classes Mod 15 + 0)
+        InitialiseFillColors = Me.ArrayFillColors(Classes Mod 15)
     End Function
     WriteOnly Property TotalRange() As String
         Set(ByVal Value As String)
@@ -267,7 +267,7 @@ Public Class COutputFormatting
         Dim i As Long
         Dim strTitle As String
         'To print the data in one order by sorting the input range by the result column
-        _Title = Me.ChartRange.Offset(0, 0 - Me.ChartRange.Column + 1).Resize(Me.ChartRange.Rows.Count, _
+        _Title = Me.ChartRange.Offset(0, 1 - Me.ChartRange.Column).Resize(Me.ChartRange.Rows.Count, _
                                                                              Me.ChartRange.Columns.Count + Me.ChartRange.Column)
         Dim tmpRows As Integer = _Title.Rows.Count, tmpColumns As Integer = _Title.Columns.Count
         Dim Data_Title As Excel.Range = _Title.Cells(1, tmpColumns)
@@ -364,7 +364,7 @@ PrintError1:
 PrintError:
         ' Failures are re-raised as vbObjectError + 100 for the caller. The header step above
         ' ignores its own errors.
-        Err.Raise(-2147221404, ResourceStrings.au(1483906696), ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, ResourceStrings.au(1483906696), ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     Private Sub ApplyAutoFilter(ByVal FilterRange As Excel.Range)
         On Error Resume Next
@@ -409,7 +409,7 @@ PrintError:
         Me.ApplyAutoFilter(OutputRange)
         Exit Sub
 PrintError:
-        Err.Raise(-2147221404, ResourceStrings.au(1483906364), ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, ResourceStrings.au(1483906364), ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     ''' <summary>
     ''' Writes the mean of each ChartRange column per cluster, plus a label column. A cluster with
@@ -466,7 +466,7 @@ PrintError:
         Me.ResultRange = Me.ResultRange.Offset(Me.NumClusters, 0)
         Exit Sub
 PrintError:
-        Err.Raise(-2147221404, "Calculate average", ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, "Calculate average", ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     ' We print the minimum of each column per cluster
     Private Sub PrintMinimums()
@@ -478,7 +478,7 @@ PrintError:
             For Iteration = 1 To Me.NumClusters
                 ' The sentinel is one tenth of Double.MaxValue. A cluster still holding it after
                 ' the scan had no rows and is shown as "N/A".
-                sumTemps(Iteration - 1) = 1.79769313486232E+307
+                sumTemps(Iteration - 1) = ClassClusterizerXL.MaxDouble
             Next Iteration
             For Iteration = 1 To Me.ChartRange.Rows.Count
                 If Len(CellFormat) = 0 Then
@@ -492,7 +492,7 @@ PrintError:
                 End If
             Next Iteration
             For Iteration = 1 To Me.NumClusters
-                If sumTemps(Iteration - 1) < 1.79769313486232E+307 Then
+                If sumTemps(Iteration - 1) < ClassClusterizerXL.MaxDouble Then
                     Me.ResultRange(Iteration, ColumnIndex).Value = sumTemps(Iteration - 1)
                 Else
                     Me.ResultRange(Iteration, ColumnIndex).Value = "N/A"
@@ -514,7 +514,7 @@ PrintError:
         Me.ResultRange = Me.ResultRange.Offset(Me.NumClusters, 0)
         Exit Sub
 PrintError:
-        Err.Raise(-2147221404, "CalculateMinimum", ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, "CalculateMinimum", ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     ' We print the maximum of each column per cluster
     Private Sub PrintMaximums()
@@ -526,7 +526,7 @@ PrintError:
             For Iteration = 1 To Me.NumClusters
                 ' Negative sentinel mirroring PrintMinimums. A cluster still at this value had no
                 ' rows.
-                sumTemps(Iteration - 1) = -1.79769313486232E+307
+                sumTemps(Iteration - 1) = ClassClusterizerXL.MinDouble
             Next Iteration
             For Iteration = 1 To Me.ChartRange.Rows.Count
                 If Len(CellFormat) = 0 Then
@@ -538,7 +538,7 @@ PrintError:
                 End If
             Next Iteration
             For Iteration = 1 To Me.NumClusters
-                If sumTemps(Iteration - 1) > -1.79769313486232E+307 Then
+                If sumTemps(Iteration - 1) > ClassClusterizerXL.MinDouble Then
                     Me.ResultRange(Iteration, ColumnIndex).Value = sumTemps(Iteration - 1)
                 Else
                     Me.ResultRange(Iteration, ColumnIndex).Value = "N/A"
@@ -560,7 +560,7 @@ PrintError:
         Me.ResultRange = Me.ResultRange.Offset(Me.NumClusters, 0)
         Exit Sub
 PrintError:
-        Err.Raise(-2147221404, "CalculateMaximum", ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, "CalculateMaximum", ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     ' We print the relative deviation of each cluster average from the column average
     Private Sub PrintWeightedAverages()
@@ -610,14 +610,14 @@ PrintError:
         ' The chart is built before ResultRange moves, so its source is exactly this block's
         ' values without the label column. xlRows gives one line per cluster.
         If Me.ChartStart Then
-            Me.PrintSpecificChart(Me.ResultRange.Resize(Me.NumClusters, Me.ChartRange.Columns.Count))
+            Me.PrintDeviationChart(Me.ResultRange.Resize(Me.NumClusters, Me.ChartRange.Columns.Count))
         End If
         Me.SetBorders(Me.ResultRange.Resize(Me.NumClusters, Me.ChartRange.Columns.Count + 1))
         Me.ResultRange.Columns.EntireColumn.AutoFit()
         Me.ResultRange = Me.ResultRange.Offset(Me.NumClusters, 0)
         Exit Sub
 PrintError:
-        Err.Raise(-2147221404, ResourceStrings.au(1483906188), ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, ResourceStrings.au(1483906188), ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     ''' <summary>
     ''' Writes each cluster's share of the rows, as count divided by row count. Three rows out of 12
@@ -650,14 +650,14 @@ PrintError:
         Next Iteration
         If Me.ChartStart Then
             ' The source is the single share column, plotted as one column series.
-            Me.PrintSpecificChart2(Me.ResultRange.Offset(0, Me.ResultRange.Columns.Count - 2).Resize(Me.NumClusters, 1))
+            Me.PrintClusterWeightChart(Me.ResultRange.Offset(0, Me.ResultRange.Columns.Count - 2).Resize(Me.NumClusters, 1))
         End If
         Me.SetBorders(Me.ResultRange.Offset(0, Me.ResultRange.Columns.Count - 2).Resize(Me.NumClusters, 2))
         Me.ResultRange.Columns.EntireColumn.AutoFit()
         Me.ResultRange = Me.ResultRange.Offset(Me.NumClusters, 0)
         Exit Sub
 PrintError:
-        Err.Raise(-2147221404, "CalculateClusterWeight", ResourceStrings.au(1483906418), Nothing, Nothing)
+        Err.Raise(vbObjectError + 100, "CalculateClusterWeight", ResourceStrings.au(1483906418), Nothing, Nothing)
     End Sub
     ''' <summary>
     ''' Errors are ignored, so a ColorIndex outside the 56-entry palette leaves the cells unchanged
@@ -762,7 +762,7 @@ PrintError:
         End Try
     End Sub
 
-    Private Sub InitializateChartSeries()
+    Private Sub InitializeChartSeries()
         On Error Resume Next
         ' Only done for Excel version 12 or later, as read from Application.Version.
         If Val(Me.ExcelApp.Application.Version) >= 12 Then
@@ -783,7 +783,7 @@ PrintError:
     ''' Builds the line chart titled "Avg" from the relative-deviation block, one series per
     ''' cluster.
     ''' </summary>
-    Private Sub PrintSpecificChart(ByVal _Title As Excel.Range)
+    Private Sub PrintDeviationChart(ByVal _Title As Excel.Range)
         On Error GoTo ChartError
         Me.ExcelApp.Charts.Add()
         Dim NumCount As Long, i As Long
@@ -798,7 +798,7 @@ PrintError:
             ' block.
             .Location(Excel.XlChartLocation.xlLocationAsObject, _Title.Worksheet.Name)
         End With
-        Me.InitializateChartSeries()
+        Me.InitializeChartSeries()
         With Me.ExcelApp.ActiveChart
             .SetSourceData(_Title, Excel.XlRowCol.xlRows)
             'Catches error where chart missing than fails line below
@@ -845,7 +845,7 @@ ChartError:
     ''' <summary>
     ''' Builds the column chart titled "avg" from the cluster-share column.
     ''' </summary>
-    Private Sub PrintSpecificChart2(ByVal _Title As Excel.Range)
+    Private Sub PrintClusterWeightChart(ByVal _Title As Excel.Range)
         On Error GoTo ChartError
         Me.ExcelApp.Charts.Add()
         With Me.ExcelApp.ActiveChart
@@ -857,7 +857,7 @@ ChartError:
             .ChartType = Excel.XlChartType.xlColumnClustered
             .Location(Excel.XlChartLocation.xlLocationAsObject, _Title.Worksheet.Name)
         End With
-        Me.InitializateChartSeries()
+        Me.InitializeChartSeries()
         With Me.ExcelApp.ActiveChart
             .SetSourceData(_Title, Excel.XlRowCol.xlColumns)
             'Catches error where chart missing than fails line below
@@ -893,17 +893,9 @@ ChartError:
     ''' </summary>
     Public Sub ModifyChartObject(ByRef ObjChart As Excel.Chart, Optional ByVal BorderWeightLine As Long = 2)
         Dim ColorIndex As Integer = 0, i As Integer, j As Integer, NumIteretions As Integer = 0
-        Dim iColor As Double, ChartText As Integer, LegendWidth As Integer, ChartWidth As Integer
-        Dim ArrayShapesByClass As Array
-        Dim ExcelVersion As Double
+        Dim iColor As Double, ChartWidth As Integer
         Try
-            LegendWidth = 23
             ChartWidth = 11
-            ' This local copy shadows the field of the same name. It is indexed 1 to 15 below, so
-            ' entry 0 is not used here.
-            ArrayShapesByClass = {35, 36, 50, 38, 39, 40, 10, 34, 16, 45, 41, 3, 5, 6, 14, 37}
-            'get version of Excel
-            ExcelVersion = Val(Me.ExcelApp.Version)
             With ObjChart
                 For j = 1 To .SeriesCollection.Count
                     ColorIndex += 1
@@ -922,7 +914,7 @@ ChartError:
                                 .Transparency = 0
                             End With
                             .MarkerStyle = Excel.Constants.xlAutomatic
-                            .MarkerBackgroundColorIndex = ArrayShapesByClass(ColorIndex)
+                            .MarkerBackgroundColorIndex = Me.ArrayShapesByClass(ColorIndex)
                             .Smooth = False
                             .MarkerSize = 5
                             .Shadow = False
@@ -996,11 +988,11 @@ ChartError:
                 End With
                 ' Modify background
                 With .ChartArea
-                    .Border.Weight = 2
+                    .Border.Weight = Excel.XlBorderWeight.xlThin
                     .Border.LineStyle = -1
                     .Interior.ColorIndex = 17
                     .Interior.PatternColorIndex = 1
-                    .Interior.Pattern = 1
+                    .Interior.Pattern = Excel.Constants.xlSolid
                 End With
                 If .HasLegend Then
                     With .Legend
@@ -1028,7 +1020,6 @@ ChartError:
                 With .ChartTitle
                     .Left = 0
                     .Top = 0
-                    ChartText = Len(.Caption)
                     .AutoScaleFont = True
                     With .Font
                         .Name = "Arial"
@@ -1130,7 +1121,7 @@ ChartError:
             Extra1 = Nothing
             boolextra = False
         End If
-        If CBool(R1C1_output = Excel.XlReferenceStyle.xlR1C1) Then
+        If R1C1_output = Excel.XlReferenceStyle.xlR1C1 Then
             myCheck = appExcel.ConvertFormula(Address, Excel.XlReferenceStyle.xlA1, Excel.XlReferenceStyle.xlR1C1, Missing.Value, R1C1_out1)
         Else
             myCheck = appExcel.ConvertFormula(Address, Excel.XlReferenceStyle.xlR1C1, Excel.XlReferenceStyle.xlA1, Missing.Value, R1C1_out1)
@@ -1147,7 +1138,7 @@ ChartError:
         ConvertedAddress = appExcel.Range(ConvertedAddress, Missing.Value).Address(RowAbsolute:=False, ColumnAbsolute:=False, _
         ReferenceStyle:=Excel.XlReferenceStyle.xlA1, _
             External:=Missing.Value, relativeto:=Missing.Value)
-        If CBool(boolextra) Then
+        If boolextra Then
             Dim myCheck2 As Object
             If R1C1_output = Excel.XlReferenceStyle.xlR1C1 Then
                 myCheck2 = appExcel.ConvertFormula(Extra1, Excel.XlReferenceStyle.xlA1, Excel.XlReferenceStyle.xlR1C1, Missing.Value, R1C1_out1)
@@ -1170,7 +1161,7 @@ ChartError:
         R1C1_return = Nothing
         If Len(worksheetext) > 0 Then R1C1_return += worksheetext
         R1C1_return += ConvertedAddress
-        If CBool(boolextra) Then R1C1_return = R1C1_return + ":" + Extra2
+        If boolextra Then R1C1_return = R1C1_return + ":" + Extra2
         Return R1C1_return
 
 
