@@ -417,14 +417,14 @@ PrintError:
     ''' </summary>
     Private Sub PrintAverages()
         On Error GoTo PrintError
-        Dim Weighted_Average As Object, sumTemps() As Double, ColumnIndex As Long, Difference As Integer, k As Long
+        Dim ClusterSums As Object, ClusterCounts() As Double, ColumnIndex As Long, ClusterIndex As Integer, k As Long
         Dim CellFormat As String = Nothing
-        ReDim Weighted_Average(Me.NumClusters - 1)
-        sumTemps = New Double(Me.NumClusters - 1) {}
+        ReDim ClusterSums(Me.NumClusters - 1)
+        ClusterCounts = New Double(Me.NumClusters - 1) {}
         For ColumnIndex = 1 To Me.ChartRange.Columns.Count
             For k = 1 To Me.NumClusters
-                Weighted_Average(k - 1) = 0
-                sumTemps(k - 1) = 0
+                ClusterSums(k - 1) = 0
+                ClusterCounts(k - 1) = 0
             Next k
             For k = 1 To Me.ChartRange.Rows.Count
                 ' CellFormat is taken from the first data cell and never reset, so every column's
@@ -434,15 +434,14 @@ PrintError:
                 End If
                 ' Labels outside 1 to NumClusters index outside the arrays. The error handler then
                 ' raises vbObjectError + 100.
-                Difference = CInt(Me.ResultArray(k) - 1)
-                Weighted_Average(Difference) = Weighted_Average(Difference) + Me.ChartRange(k, ColumnIndex).Value
-                sumTemps(Difference) = sumTemps(Difference) + 1
+                ClusterIndex = CInt(Me.ResultArray(k) - 1)
+                ClusterSums(ClusterIndex) = ClusterSums(ClusterIndex) + Me.ChartRange(k, ColumnIndex).Value
+                ClusterCounts(ClusterIndex) = ClusterCounts(ClusterIndex) + 1
             Next k
             For k = 1 To Me.NumClusters
-                If sumTemps(k - 1) > 0 Then
-                    ' Weighted_Average holds plain sums here. For values 2 and 4 in cluster 1, the
-                    ' result is 6 / 2 = 3.
-                    Me.ResultRange(k, ColumnIndex) = Weighted_Average(k - 1) / sumTemps(k - 1)
+                If ClusterCounts(k - 1) > 0 Then
+                    ' For values 2 and 4 in cluster 1, the result is 6 / 2 = 3.
+                    Me.ResultRange(k, ColumnIndex) = ClusterSums(k - 1) / ClusterCounts(k - 1)
                 Else
                     Me.ResultRange(k, ColumnIndex) = "N/A"
                 End If
@@ -471,29 +470,29 @@ PrintError:
     ' We print the minimum of each column per cluster
     Private Sub PrintMinimums()
         On Error GoTo PrintError
-        Dim ColumnIndex As Long, Difference As Integer, Iteration As Long, sumTemps As Object
+        Dim ColumnIndex As Long, ClusterIndex As Integer, Iteration As Long, ClusterMinimums As Object
         Dim CellFormat As String = Nothing
-        ReDim sumTemps(Me.NumClusters - 1)
+        ReDim ClusterMinimums(Me.NumClusters - 1)
         For ColumnIndex = 1 To Me.ChartRange.Columns.Count
             For Iteration = 1 To Me.NumClusters
                 ' The sentinel is one tenth of Double.MaxValue. A cluster still holding it after
                 ' the scan had no rows and is shown as "N/A".
-                sumTemps(Iteration - 1) = ClassClusterizerXL.MaxDouble
+                ClusterMinimums(Iteration - 1) = ClassClusterizerXL.MaxDouble
             Next Iteration
             For Iteration = 1 To Me.ChartRange.Rows.Count
                 If Len(CellFormat) = 0 Then
                     CellFormat = CStr(Me.ChartRange(Iteration, ColumnIndex).NumberFormat)
                 End If
-                Difference = CInt(Me.ResultArray(Iteration) - 1)
+                ClusterIndex = CInt(Me.ResultArray(Iteration) - 1)
                 ' Comparison is late-bound on the cell Value, so text or empty cells take part in
                 ' the minimum on Object comparison rules.
-                If sumTemps(Difference) > Me.ChartRange(Iteration, ColumnIndex).Value Then
-                    sumTemps(Difference) = Me.ChartRange(Iteration, ColumnIndex).Value
+                If ClusterMinimums(ClusterIndex) > Me.ChartRange(Iteration, ColumnIndex).Value Then
+                    ClusterMinimums(ClusterIndex) = Me.ChartRange(Iteration, ColumnIndex).Value
                 End If
             Next Iteration
             For Iteration = 1 To Me.NumClusters
-                If sumTemps(Iteration - 1) < ClassClusterizerXL.MaxDouble Then
-                    Me.ResultRange(Iteration, ColumnIndex).Value = sumTemps(Iteration - 1)
+                If ClusterMinimums(Iteration - 1) < ClassClusterizerXL.MaxDouble Then
+                    Me.ResultRange(Iteration, ColumnIndex).Value = ClusterMinimums(Iteration - 1)
                 Else
                     Me.ResultRange(Iteration, ColumnIndex).Value = "N/A"
                 End If
@@ -519,27 +518,27 @@ PrintError:
     ' We print the maximum of each column per cluster
     Private Sub PrintMaximums()
         On Error GoTo PrintError
-        Dim ColumnIndex As Long, Difference As Integer, Iteration As Long, sumTemps As Object
+        Dim ColumnIndex As Long, ClusterIndex As Integer, Iteration As Long, ClusterMaximums As Object
         Dim CellFormat As String = Nothing
-        ReDim sumTemps(Me.NumClusters - 1)
+        ReDim ClusterMaximums(Me.NumClusters - 1)
         For ColumnIndex = 1 To Me.ChartRange.Columns.Count
             For Iteration = 1 To Me.NumClusters
                 ' Negative sentinel mirroring PrintMinimums. A cluster still at this value had no
                 ' rows.
-                sumTemps(Iteration - 1) = ClassClusterizerXL.MinDouble
+                ClusterMaximums(Iteration - 1) = ClassClusterizerXL.MinDouble
             Next Iteration
             For Iteration = 1 To Me.ChartRange.Rows.Count
                 If Len(CellFormat) = 0 Then
                     CellFormat = CStr(Me.ChartRange(Iteration, ColumnIndex).NumberFormat)
                 End If
-                Difference = CInt(Me.ResultArray(Iteration) - 1)
-                If sumTemps(Difference) < Me.ChartRange(Iteration, ColumnIndex).Value Then
-                    sumTemps(Difference) = Me.ChartRange(Iteration, ColumnIndex).Value
+                ClusterIndex = CInt(Me.ResultArray(Iteration) - 1)
+                If ClusterMaximums(ClusterIndex) < Me.ChartRange(Iteration, ColumnIndex).Value Then
+                    ClusterMaximums(ClusterIndex) = Me.ChartRange(Iteration, ColumnIndex).Value
                 End If
             Next Iteration
             For Iteration = 1 To Me.NumClusters
-                If sumTemps(Iteration - 1) > ClassClusterizerXL.MinDouble Then
-                    Me.ResultRange(Iteration, ColumnIndex).Value = sumTemps(Iteration - 1)
+                If ClusterMaximums(Iteration - 1) > ClassClusterizerXL.MinDouble Then
+                    Me.ResultRange(Iteration, ColumnIndex).Value = ClusterMaximums(Iteration - 1)
                 Else
                     Me.ResultRange(Iteration, ColumnIndex).Value = "N/A"
                 End If
@@ -565,32 +564,32 @@ PrintError:
     ' We print the relative deviation of each cluster average from the column average
     Private Sub PrintWeightedAverages()
         On Error GoTo PrintError
-        Dim sumTemps() As Double, ColumnIndex As Long, Difference As Integer, Iteration As Long
+        Dim ClusterCounts() As Double, ColumnIndex As Long, ClusterIndex As Integer, Iteration As Long
         Dim ClusterSums(Me.NumClusters - 1) As Double
-        ReDim sumTemps(Me.NumClusters - 1)
+        ReDim ClusterCounts(Me.NumClusters - 1)
         ' The row count of ChartRange, used as the divisor for the column mean.
-        Dim AverageFieldType As Double = Me.ChartRange.Rows.Count
+        Dim RowsCount As Double = Me.ChartRange.Rows.Count
         Dim ColumnTotal As Double
         For ColumnIndex = 1 To Me.ChartRange.Columns.Count
             For Iteration = 1 To Me.NumClusters
                 ClusterSums(Iteration - 1) = 0
-                sumTemps(Iteration - 1) = 0
+                ClusterCounts(Iteration - 1) = 0
             Next Iteration
             ColumnTotal = 0
             For Iteration = 1 To Me.ChartRange.Rows.Count
-                Difference = CInt(Me.ResultArray(Iteration) - 1)
+                ClusterIndex = CInt(Me.ResultArray(Iteration) - 1)
                 ColumnTotal = ColumnTotal + Me.ChartRange(Iteration, ColumnIndex).Value
-                ClusterSums(Difference) = ClusterSums(Difference) + Me.ChartRange(Iteration, ColumnIndex).Value
-                sumTemps(Difference) = sumTemps(Difference) + 1
+                ClusterSums(ClusterIndex) = ClusterSums(ClusterIndex) + Me.ChartRange(Iteration, ColumnIndex).Value
+                ClusterCounts(ClusterIndex) = ClusterCounts(ClusterIndex) + 1
             Next Iteration
             For Iteration = 1 To Me.NumClusters
-                If sumTemps(Iteration - 1) > 0 Then
+                If ClusterCounts(Iteration - 1) > 0 Then
                     ' "N/A" is written whenever the column total is zero or negative, not only
                     ' when it is zero.
-                    If ColumnTotal > 0 And AverageFieldType > 0 Then
+                    If ColumnTotal > 0 And RowsCount > 0 Then
                         ' The relative deviation of the cluster mean from the column mean. A
                         ' column mean of 10 and a cluster mean of 12 give (12 − 10) / 10 = 0.2.
-                        Me.ResultRange(Iteration, ColumnIndex) = (ClusterSums(Iteration - 1) / sumTemps(Iteration - 1) - ColumnTotal / AverageFieldType) / (ColumnTotal / AverageFieldType)
+                        Me.ResultRange(Iteration, ColumnIndex) = (ClusterSums(Iteration - 1) / ClusterCounts(Iteration - 1) - ColumnTotal / RowsCount) / (ColumnTotal / RowsCount)
                     Else
                         Me.ResultRange(Iteration, ColumnIndex) = "N/A"
                     End If
@@ -625,19 +624,19 @@ PrintError:
     ''' </summary>
     Private Sub PrintClusterWeight()
         On Error GoTo PrintError
-        Dim sumTemps(Me.NumClusters - 1) As Double
-        Dim Iteration As Long, Difference As Integer
-        Dim AverageFieldType As Double = Me.ChartRange.Rows.Count
+        Dim ClusterCounts(Me.NumClusters - 1) As Double
+        Dim Iteration As Long, ClusterIndex As Integer
+        Dim RowsCount As Double = Me.ChartRange.Rows.Count
         For Iteration = 1 To Me.ChartRange.Rows.Count
-            Difference = CInt(Me.ResultArray(Iteration) - 1)
-            sumTemps(Difference) = sumTemps(Difference) + 1
+            ClusterIndex = CInt(Me.ResultArray(Iteration) - 1)
+            ClusterCounts(ClusterIndex) = ClusterCounts(ClusterIndex) + 1
         Next Iteration
 
         For Iteration = 1 To Me.NumClusters
-            If AverageFieldType > 0 Then
+            If RowsCount > 0 Then
                 ' With the width set by TotalRange, the share goes in the second-to-last column of
                 ' ResultRange and its label in the last.
-                Me.ResultRange(Iteration, Me.ResultRange.Columns.Count - 1) = sumTemps(Iteration - 1) / AverageFieldType
+                Me.ResultRange(Iteration, Me.ResultRange.Columns.Count - 1) = ClusterCounts(Iteration - 1) / RowsCount
             Else
                 Me.ResultRange(Iteration, Me.ResultRange.Columns.Count - 1) = "N/A"
             End If
