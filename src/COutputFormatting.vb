@@ -9,7 +9,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' labels must run 1 to NumClusters.
 ''' </summary>
 Public Class COutputFormatting
-    Private XMaxChartObject As Double, YMaxChartObject As Double, TmpRange As Excel.Range
+    Private XMaxChartObject As Double, YMaxChartObject As Double, HeaderRange As Excel.Range
     Private ExcelApp As Excel.Application
     ''' <summary>
     ''' Palette ColorIndex values, one per cluster, used for cell fills, chart series borders and
@@ -225,10 +225,10 @@ Public Class COutputFormatting
     Private Sub FinishingTouches()
         On Error Resume Next
         Dim Iteration As Integer
-        ' TmpRange is the header cell above the output column, or the header row above the cluster
-        ' columns, set by PrintToOneColumn or PrintToClusterColumns. Charts go to its right,
-        ' starting level with its top.
-        With Me.TmpRange
+        ' HeaderRange is the header cell above the output column, or the header row above the
+        ' cluster columns, set by PrintToOneColumn or PrintToClusterColumns. Charts go to its
+        ' right, starting level with its top.
+        With Me.HeaderRange
             Me.XMaxChartObject = CDbl(.Left + .Width)
             Me.YMaxChartObject = CDbl(.Top)
         End With
@@ -263,33 +263,33 @@ Public Class COutputFormatting
     ''' </summary>
     Private Sub StartSorting()
         On Error GoTo PrintError1
-        Dim _Title As Excel.Range
+        Dim SortRange As Excel.Range
         Dim i As Long
-        Dim strTitle As String
+        Dim SheetName As String
         'To print the data in one order by sorting the input range by the result column
-        _Title = Me.ChartRange.Offset(0, 1 - Me.ChartRange.Column).Resize(Me.ChartRange.Rows.Count, _
+        SortRange = Me.ChartRange.Offset(0, 1 - Me.ChartRange.Column).Resize(Me.ChartRange.Rows.Count, _
                                                                              Me.ChartRange.Columns.Count + Me.ChartRange.Column)
-        Dim tmpRows As Integer = _Title.Rows.Count, tmpColumns As Integer = _Title.Columns.Count
-        Dim Data_Title As Excel.Range = _Title.Cells(1, tmpColumns)
-        Dim NewArray As Object = New Object(tmpRows - 1) {}
+        Dim tmpRows As Integer = SortRange.Rows.Count, tmpColumns As Integer = SortRange.Columns.Count
+        Dim SortKey As Excel.Range = SortRange.Cells(1, tmpColumns)
+        Dim SavedValues As Object = New Object(tmpRows - 1) {}
         ' Saves the key column's existing values before the labels overwrite them.
         For i = 1 To tmpRows
-            If _Title.Cells(i, tmpColumns).Value Is Nothing Then
-                NewArray(i - 1) = Nothing
+            If SortRange.Cells(i, tmpColumns).Value Is Nothing Then
+                SavedValues(i - 1) = Nothing
             Else
-                NewArray(i - 1) = _Title.Cells(i, tmpColumns).Value
+                SavedValues(i - 1) = SortRange.Cells(i, tmpColumns).Value
             End If
-            _Title.Cells(i, tmpColumns) = Me.ResultArray(i)
+            SortRange.Cells(i, tmpColumns) = Me.ResultArray(i)
         Next i
 
-        strTitle = _Title.Parent.Name.ToString
-        With Me.myExcel.Worksheets(strTitle)
+        SheetName = SortRange.Parent.Name.ToString
+        With Me.myExcel.Worksheets(SheetName)
             .Sort.SortFields.Clear()
             ' Sorts ascending on the label column only, so rows keep their relative order only as
             ' far as Excel's sort preserves it.
-            .Sort.SortFields.Add(Key:=Data_Title, SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
+            .Sort.SortFields.Add(Key:=SortKey, SortOn:=Excel.XlSortOn.xlSortOnValues, Order:=Excel.XlSortOrder.xlAscending, DataOption:=Excel.XlSortDataOption.xlSortNormal)
             With .Sort
-                .SetRange(_Title)
+                .SetRange(SortRange)
                 ' xlGuess lets Excel decide whether the first row is a header. If Excel treats it
                 ' as one, that row stays in place and is not sorted.
                 .Header = Excel.XlYesNoGuess.xlGuess
@@ -301,14 +301,14 @@ Public Class COutputFormatting
         End With
         ' Reads the sorted labels back into ResultArray, then writes the saved values back by row
         ' position.
-        With _Title
+        With SortRange
             For i = 1 To tmpRows
-                If _Title.Cells(i, tmpColumns).Value Is Nothing Then
+                If SortRange.Cells(i, tmpColumns).Value Is Nothing Then
                     Me.ResultArray(i) = Nothing
                 Else
-                    Me.ResultArray(i) = _Title.Cells(i, tmpColumns).Value
+                    Me.ResultArray(i) = SortRange.Cells(i, tmpColumns).Value
                 End If
-                .Cells(i, tmpColumns).Value = NewArray(i - 1)
+                .Cells(i, tmpColumns).Value = SavedValues(i - 1)
             Next i
         End With
         Exit Sub
@@ -318,7 +318,7 @@ PrintError1:
         ' the failing row when writing the labels failed.
         Dim labelledRows As Long = i - 1
         For i = 1 To labelledRows
-            _Title.Cells(i, tmpColumns).Value = NewArray(i - 1)
+            SortRange.Cells(i, tmpColumns).Value = SavedValues(i - 1)
         Next i
     End Sub
 
@@ -350,7 +350,7 @@ PrintError1:
             .Font.Bold = True
         End With
         ' FinishingTouches positions the charts from this cell.
-        Me.TmpRange = OutputRange.Cells(0, 1)
+        Me.HeaderRange = OutputRange.Cells(0, 1)
         On Error GoTo PrintError
         ' The entry at LBound is skipped, so ResultArray index k goes to row k of the output.
         For Iteration = LBound(Me.ResultArray, 1) + 1 To UBound(Me.ResultArray, 1)
@@ -394,7 +394,7 @@ PrintError:
             OutputRange.Cells(0, ClusterIndex).Font.Bold = True
         Next ClusterIndex
         ' FinishingTouches positions the charts from this header row.
-        Me.TmpRange = OutputRange.Cells(0, 1).Resize(1, Me.NumClusters)
+        Me.HeaderRange = OutputRange.Cells(0, 1).Resize(1, Me.NumClusters)
         On Error GoTo PrintError
         ' The entry at LBound is skipped, as in PrintToOneColumn, so the headers stay.
         For Iteration = LBound(Me.ResultArray, 1) + 1 To UBound(Me.ResultArray, 1)
@@ -807,7 +807,7 @@ PrintError:
             .HasTitle = True
             .ChartTitle.Text = "Avg"
             On Error GoTo ChartError
-            Dim Obj As Object, AxisX As Object
+            Dim Obj As Object, SeriesBorder As Object
             For i = 1 To .SeriesCollection.Count
                 On Error Resume Next
                 ' Reset before the read, so a series whose Name cannot be read is skipped.
@@ -818,13 +818,13 @@ PrintError:
                     Obj = .SeriesCollection(i)
                     With Obj
                         .Name = ResourceStrings.au(1483906355) & i
-                        AxisX = .Border
-                        With AxisX
+                        SeriesBorder = .Border
+                        With SeriesBorder
                             .ColorIndex = Me.InitialiseShapesByClass(i)
                             .Weight = Excel.XlBorderWeight.xlThin
                             .LineStyle = Excel.XlLineStyle.xlContinuous
                         End With
-                        AxisX = Nothing
+                        SeriesBorder = Nothing
                         On Error Resume Next
                         ' Category labels come from the row directly above ChartRange. If that row
                         ' does not exist, the error is ignored.
@@ -891,10 +891,10 @@ ChartError:
     ''' and is shown in a message box instead of being raised.
     ''' </summary>
     Public Sub ModifyChartObject(ByRef ObjChart As Excel.Chart, Optional ByVal BorderWeightLine As Long = 2)
-        Dim ColorIndex As Integer = 0, i As Integer, j As Integer, NumIteretions As Integer = 0
-        Dim iColor As Double, ChartWidth As Integer
+        Dim ColorIndex As Integer = 0, i As Integer, j As Integer, BarColorIndex As Integer = 0
+        Dim LegendHeight As Double, TickLabelsColorIndex As Integer
         Try
-            ChartWidth = 11
+            TickLabelsColorIndex = 11
             With ObjChart
                 For j = 1 To .SeriesCollection.Count
                     ColorIndex += 1
@@ -920,14 +920,14 @@ ChartError:
                             'column chart: every bar gets its own colour
                         ElseIf ObjChart.ChartType = Excel.XlChartType.xlColumnClustered Then
                             For i = 1 To .Points.Count
-                                ' NumIteretions is not reset per series, so bar colours keep
+                                ' BarColorIndex is not reset per series, so bar colours keep
                                 ' cycling across all series' points.
-                                NumIteretions += 1
-                                If NumIteretions = 16 Then NumIteretions = 1
+                                BarColorIndex += 1
+                                If BarColorIndex = 16 Then BarColorIndex = 1
                                 With .Points(i)
                                     With .Format.Fill
                                         .Visible = MsoTriState.msoTrue
-                                        .ForeColor.RGB = Me.InitialiseFillColors(NumIteretions)
+                                        .ForeColor.RGB = Me.InitialiseFillColors(BarColorIndex)
                                         .Transparency = 0
                                         .Solid()
                                     End With
@@ -941,8 +941,7 @@ ChartError:
                     .Name = "Arial"
                     .Size = 10
                     .Shadow = False
-                    ' ChartWidth is used only as this palette ColorIndex for the category labels.
-                    .ColorIndex = ChartWidth
+                    .ColorIndex = TickLabelsColorIndex
                     .Background = Excel.Constants.xlAutomatic
                 End With
                 'modify Y axis
@@ -1059,14 +1058,14 @@ ChartError:
                         ' starts just below the legend's height.
                         .Left = ObjChart.ChartArea.Width - .Width
                         .Height = .Height + 8
-                        iColor = .Height
+                        LegendHeight = .Height
                     End With
                     'make plot area start below the legend
                     With .PlotArea
                         .Left = 0
                         .Width = 600
-                        .Top = iColor
-                        .Height = ObjChart.ChartArea.Height - iColor
+                        .Top = LegendHeight
+                        .Height = ObjChart.ChartArea.Height - LegendHeight
                     End With
                     With .Legend
                         .Width = 250
@@ -1093,28 +1092,28 @@ ChartError:
     ''' </summary>
     Public Function R1C1converter(ByRef appExcel As Excel.Application, ByVal Address As String,
     Optional ByVal R1C1_output As Integer = 1) As String
-        Dim Extra1 As String, boolextra As Boolean, intColumn As Integer
-        Dim temp As String, ConvertedAddress As String
+        Dim Extra1 As String, boolextra As Boolean, separatorPosition As Integer
+        Dim originalAddress As String, ConvertedAddress As String
         Dim R1C1_out1 As Excel.Range = Nothing, Extra2 As String = Nothing
         Dim worksheetext As String
         Dim R1C1_return As String
         Dim myCheck As Object
 
         On Error GoTo ConverterError
-        temp = Address
+        originalAddress = Address
         'Stores worksheet name if exist
-        intColumn = InStr(1, Address, "!", CompareMethod.Text)
-        If intColumn > 0 Then
-            worksheetext = Mid(Address, 1, intColumn)
-            Address = Mid(Address, intColumn + 1)
+        separatorPosition = InStr(1, Address, "!", CompareMethod.Text)
+        If separatorPosition > 0 Then
+            worksheetext = Mid(Address, 1, separatorPosition)
+            Address = Mid(Address, separatorPosition + 1)
         Else
             worksheetext = Nothing
         End If
         ' Each side of a ":" range is converted separately.
-        intColumn = InStr(1, Address, ":", CompareMethod.Text)
-        If intColumn > 0 Then
-            Extra1 = Mid(Address, intColumn + 1)
-            Address = Mid(Address, 1, intColumn - 1)
+        separatorPosition = InStr(1, Address, ":", CompareMethod.Text)
+        If separatorPosition > 0 Then
+            Extra1 = Mid(Address, separatorPosition + 1)
+            Address = Mid(Address, 1, separatorPosition - 1)
             boolextra = True
         Else
             Extra1 = Nothing
@@ -1166,7 +1165,7 @@ ChartError:
 
 ConverterError:
         Err.Clear()
-        Return temp
+        Return originalAddress
     End Function
 #End Region
 End Class
